@@ -789,6 +789,7 @@ Public Class BinaryLogisticRegression
         Dim H2 As Double
         Dim Fault As Integer
         Dim SearchFault As Integer
+        Dim Converged As Boolean
         Dim WorkInv(,) As Double = Nothing
         Dim FirstWorks() As Double = Nothing
         Dim FirstB() As Double = Nothing
@@ -893,7 +894,7 @@ Public Class BinaryLogisticRegression
             'Step 4
             If Iter = 1 Or Log2LH2_ < H2 Then
                 If lambda = 1 And H2 > 0 Then
-                    If Abs(Log2LH2_ - H2) / Abs(H2) < Convg_ Then Exit For
+                    If Abs(Log2LH2_ - H2) / Abs(H2) < Convg_ Then Converged = True
                 End If
                 'Step 5
                 lambda = 1.0#
@@ -940,6 +941,9 @@ Public Class BinaryLogisticRegression
                     FirstWorks = Works
                     FirstB = b_
                 End If
+                ' Leaves only after the information matrix is formed at the converged estimates,
+                ' so the variance-covariance matrix below belongs to them.
+                If Converged Then Exit For
             Else
                 'Step 10
                 For j = 0 To Pi - 1
