@@ -138,12 +138,12 @@ Public Module DescriptiveStatistics
     Private Function LogGamma(ByVal x As Double) As Double
         '//
         '// Natural log of the gamma function for x > 0: the recurrence
-        '// ln G(x) = ln G(x + 1) - ln x lifts x to 7 or more, where Stirling's
+        '// ln G(x) = ln G(x + 1) - ln x lifts x to 15 or more, where Stirling's
         '// series is accurate to double precision.
         '//
         Dim shift As Double = 0
         Dim x2 As Double
-        Do While x < 7
+        Do While x < 15
             shift += Math.Log(x)
             x += 1
         Loop
