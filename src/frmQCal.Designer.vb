@@ -608,7 +608,6 @@ Partial Class frmQCal
         Me.dgTxtXvalues.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
         Me.dgTxtXvalues.HeaderText = "Dose [X]"
         Me.dgTxtXvalues.Name = "dgTxtXvalues"
-        Me.dgTxtXvalues.ReadOnly = True
         Me.dgTxtXvalues.Width = 73
         '
         'dgTxtDead
@@ -616,7 +615,6 @@ Partial Class frmQCal
         Me.dgTxtDead.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
         Me.dgTxtDead.HeaderText = "Inactive[Y]"
         Me.dgTxtDead.Name = "dgTxtDead"
-        Me.dgTxtDead.ReadOnly = True
         Me.dgTxtDead.Width = 83
         '
         'dgTxtTotal
@@ -624,7 +622,6 @@ Partial Class frmQCal
         Me.dgTxtTotal.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
         Me.dgTxtTotal.HeaderText = "Total"
         Me.dgTxtTotal.Name = "dgTxtTotal"
-        Me.dgTxtTotal.ReadOnly = True
         Me.dgTxtTotal.Width = 56
         '
         'frmQCal

@@ -578,7 +578,7 @@ Public Class frmQCal
     Handles tsbGridEdit.Click
         If tsbGridEdit.Checked = True Then
             Try
-                dgDosis_Validating(tsbGridEdit, e)
+                dgDosis_Validating(tsbGridEdit, New System.ComponentModel.CancelEventArgs)
             Catch ex As Exception
             End Try
             ' Locks the grid and enables OK whatever the outcome of the Try above.
@@ -941,6 +941,8 @@ Public Class frmQCal
 
         Dim iRow, i, ic, iCol As Integer
         iRow = dgDosis.Rows.Count
+        ' While the grid is editable its last row is the empty new row, which holds no data.
+        If iRow > 0 AndAlso dgDosis.Rows(iRow - 1).IsNewRow Then iRow -= 1
         ic = dgDosis.ColumnCount
 
         ' Only reports problems. It never sets e.Cancel, so Validated still runs and locks the
