@@ -72,3 +72,78 @@ Public Class FormTests
         End Using
     End Sub
 End Class
+
+Public Class GridTests
+
+    <Fact>
+    Public Sub EditThenEditAgainLocksTheChangedGrid()
+        Using form = ShowMainForm()
+            form.tsbGridEdit.PerformClick()
+            Assert.False(form.dgDosis.ReadOnly)
+            Assert.Equal(10, form.dgDosis.RowCount)
+            Assert.False(form.btnOK.Enabled)
+            Assert.False(form.tsbExcelCreate.Enabled)
+            form.dgDosis.CurrentCell = form.dgDosis(1, 2)
+            Assert.True(form.dgDosis.BeginEdit(True))
+            form.dgDosis.EditingControl.Text = "11"
+            form.dgDosis.EndEdit()
+
+            form.tsbGridEdit.PerformClick()
+            Assert.Equal("11", form.dgDosis(1, 2).Value)
+            Assert.True(form.dgDosis.ReadOnly)
+            Assert.False(form.dgDosis.AllowUserToAddRows)
+            Assert.Equal(9, form.dgDosis.RowCount)
+            Assert.True(form.btnOK.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EraseEmptiesTheGrid()
+        Using form = ShowMainForm()
+            form.tsbErase.PerformClick()
+            Assert.Equal(0, form.dgDosis.RowCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyAndPasteGoThroughTheClipboard()
+        Using form = ShowMainForm()
+            form.dgDosis.ClearSelection()
+            form.dgDosis(0, 6).Selected = True
+            form.dgDosis(1, 6).Selected = True
+            form.tsbGridCopy.PerformClick()
+            Assert.Equal("0.1" & vbTab & "36", Clipboard.GetText().Trim())
+
+            Clipboard.SetText("0.5" & vbTab & "3" & vbTab & "20" & vbCrLf & "1" & vbTab & "9" & vbTab & "20")
+            form.tsbPaste.PerformClick()
+            Assert.Equal(2, form.dgDosis.RowCount)
+            Assert.Equal({"0.5", "3", "20", "1", "9", "20"},
+                         {form.dgDosis(0, 0).Value, form.dgDosis(1, 0).Value, form.dgDosis(2, 0).Value,
+                          form.dgDosis(0, 1).Value, form.dgDosis(1, 1).Value, form.dgDosis(2, 1).Value})
+
+            ' Ctrl+V writes from the current cell on, adding rows as it needs them.
+            Clipboard.SetText("7" & vbTab & "1" & vbTab & "10" & vbCrLf & "8" & vbTab & "2" & vbTab & "10")
+            form.dgDosis.CurrentCell = form.dgDosis(0, 1)
+            Raise(form.dgDosis, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.V))
+            Assert.Equal("0.5", form.dgDosis(0, 0).Value)
+            Assert.Equal({7.0, 1, 10, 8, 2, 10},
+                         {CDbl(form.dgDosis(0, 1).Value), CDbl(form.dgDosis(1, 1).Value), CDbl(form.dgDosis(2, 1).Value),
+                          CDbl(form.dgDosis(0, 2).Value), CDbl(form.dgDosis(1, 2).Value), CDbl(form.dgDosis(2, 2).Value)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetGridDataConvertsColumnsAndSkipsTheNewRow()
+        Using form = ShowMainForm()
+            form.tsbErase.PerformClick()
+            form.tsbGridEdit.PerformClick()
+            form.dgDosis.Rows.Add("0.5", "4.5", "10")
+            form.dgDosis.Rows.Add("2", "5.5", "10")
+            Dim doses As Double() = form.getGridData(1, True)
+            Dim dead As Integer() = form.getGridData(2)
+            ' One slot more than the rows, left at 0; fractions round to even.
+            Assert.Equal({0.5, 2.0, 0.0}, doses)
+            Assert.Equal({4, 6, 0}, dead)
+        End Using
+    End Sub
+End Class
