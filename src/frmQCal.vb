@@ -425,8 +425,8 @@ Public Class frmQCal
         ' Tell ZedGraph to refigure the
         ' axes since the data have changed
         zgc.AxisChange()
-        ' AxisChange rescales the axes to the new points. Refresh then repaints the form.
-        Refresh()
+        ' AxisChange rescales the axes to the new points. Refresh then repaints the graph.
+        zgc.Refresh()
     End Sub
 
     Private Sub ClearGraph( _
@@ -461,7 +461,7 @@ Public Class frmQCal
 
         End With
 
-        Refresh()
+        zgc.Refresh()
     End Sub
 
     Private Sub dgDosis_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
