@@ -319,7 +319,7 @@ Public Class IRTimeResponseExp
             ' VB "/" divides as Double, so 3 dead of 8 gives 37.5, not 0. A zero batch yields NaN
             ' or Infinity instead of an exception.
             dtrOutputDataTableRows(i)("yTest") = iDead(i) / iBatch(i) * 100
-            dtrOutputDataTableRows(i)("yAdjusted") = getYadjustedLogistic(dModelIntercept, dModelSlope, dTime_(i))
+            dtrOutputDataTableRows(i)("yAdjusted") = getYadjustedLogistic(dModelIntercept, dModelSlope, Log(dTime_(i)))
             dTablOutputDataTable_.Rows.Add(dtrOutputDataTableRows(i))
         Next
         Dim rDataRow As DataRow
@@ -537,7 +537,7 @@ Public Class IRTimeResponseExp
         For i = 0 To iNumTimeIntervals_ - 1
             xvaluen(i) = Me.dTime_(i)
             ytests(i) = Me.iDead(i) / Me.iBatch(i) * 100
-            yadjust1(i) = getYadjustedLogistic(Me.dModelIntercept, Me.dModelSlope, Me.dTime_(i))
+            yadjust1(i) = getYadjustedLogistic(Me.dModelIntercept, Me.dModelSlope, Log(Me.dTime_(i)))
         Next
 
         ' This loop runs to dTime.Length while the arrays were sized by iNumTimeIntervals, so the
