@@ -1,4 +1,6 @@
 Imports Qcal
+Imports System.Xml.Linq
+Imports Qcal.IRMA
 
 Public Class FormTests
 
@@ -20,7 +22,10 @@ Public Class FormTests
     <Fact>
     Public Sub OkFitsTheDoseResponseSample()
         Using form = ShowMainForm()
+            Dim graphPainted = False
+            AddHandler form.graphPanel.Paint, Sub() graphPainted = True
             form.btnOK.PerformClick()
+            Assert.True(graphPainted)
             Assert.Equal("4.8471", form.txtIntercept.Text)
             Assert.Equal("0.5434", form.txtInterceptStdError.Text)
             Assert.Equal("8.9198", form.txtInterceptZValue.Text)
@@ -144,6 +149,74 @@ Public Class GridTests
             ' One slot more than the rows, left at 0; fractions round to even.
             Assert.Equal({0.5, 2.0, 0.0}, doses)
             Assert.Equal({4, 6, 0}, dead)
+        End Using
+    End Sub
+End Class
+
+Public Class ResultTests
+
+    Private Shared ReadOnly ss As XNamespace = "urn:schemas-microsoft-com:office:spreadsheet"
+
+    Private Shared Function ExportedRows(table As DataTable) As List(Of String())
+        Dim path = IO.Path.GetTempFileName()
+        Qcal.DDSS.CreateXLMSS(path, "IRMA outfile", table)
+        Dim book = XDocument.Load(path)
+        File.Delete(path)
+        Assert.Equal("IRMA outfile", book.Root.Element(ss + "Worksheet").Attribute(ss + "Name").Value)
+        Return book.Descendants(ss + "Row").Select(Function(r) r.Elements(ss + "Cell").Select(Function(c) c.Element(ss + "Data").Value).ToArray()).ToList()
+    End Function
+
+    <Fact>
+    Public Sub ExportWritesTheFitOfEitherModeAsAWorkbook()
+        Using form = ShowMainForm()
+            form.btnOK.PerformClick()
+            Dim rows = ExportedRows(DirectCast(PrivateField(form, "myDoseResExp"), IRDoseResponseExp).MakeOutputDataTable())
+            Assert.Equal({"IRMA", "Dose", "Dead", "Batch", "D", "E", "logDose", "yTest", "yAdjusted"}, rows(0))
+            Assert.Equal(1 + 9 + 1 + 10, rows.Count)
+            Assert.Equal({"", "0.1", "36", "60"}, rows(7).Take(4).ToArray())
+            Assert.Equal(60.0, CDbl(rows(7)(7)))
+            Assert.All(rows(10), Sub(cell) Assert.Equal("", cell))
+            Assert.Equal({"Intercept", "Slope", "LC50", "LC90", "b0 SE", "b0 Z val", "b0 pval", "b1 SE", "b1 Z val", "b1 pval"},
+                         rows.Skip(11).Select(Function(r) r(0)).ToArray())
+            Assert.Equal(4.8471, CDbl(rows(11)(1)), 4)
+            Assert.Equal(-2.2207, CDbl(rows(13)(1)), 4)
+
+            form.tsbTimeResponse.PerformClick()
+            form.btnOK.PerformClick()
+            rows = ExportedRows(DirectCast(PrivateField(form, "myTimeResExp"), IRTimeResponseExp).MakeOutputDataTable())
+            Assert.Equal(1 + 6 + 1 + 10, rows.Count)
+            Assert.Equal("LT50", rows(10)(0))
+            ' Fitted mortality at 10 minutes, on the log scale the model was fitted on.
+            Assert.Equal(1.137, CDbl(rows(1)(8)), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CustomValuesSolveTheModelForTheSliderValue()
+        Using form = ShowMainForm()
+            form.btnOK.PerformClick()
+            Using stats As New frmQCalStats(PrivateField(form, "myDoseResExp"), 0)
+                stats.Tag = 0
+                stats.Show()
+                Assert.Equal("Custom Value", stats.Text)
+                Assert.Equal(4.8471, CDbl(stats.txtB0.Text), 4)
+                Assert.Equal(2.1827, CDbl(stats.txtB1.Text), 4)
+                Assert.Equal("0.5", stats.txtXValue.Text)
+                Assert.Equal(-2.2207, CDbl(stats.txtYAdjValue.Text), 4)
+
+                stats.tbrResponseValue.Value = 90
+                Raise(stats.tbrResponseValue, "OnScroll", EventArgs.Empty)
+                Assert.Equal("0.9", stats.txtXValue.Text)
+                Assert.Equal(-1.214, CDbl(stats.txtYAdjValue.Text), 4)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelClosesTheProgram()
+        Using form = ShowMainForm()
+            form.btnCancel.PerformClick()
+            Assert.True(form.IsDisposed)
         End Using
     End Sub
 End Class
