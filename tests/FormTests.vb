@@ -73,6 +73,7 @@ Public Class FormTests
             form.tsbDoseResponse.PerformClick()
             Assert.Equal("QCal - Dose Response", form.Text)
             Assert.Equal(9, form.dgDosis.RowCount)
+            Assert.Empty(form.graphPanel.GraphPane.CurveList)
             Assert.False(form.tsbExcelCreate.Enabled)
         End Using
     End Sub
