@@ -732,7 +732,8 @@ Public Class frmQCal
 
 
         For Each astr In rowVal
-            If astr = Environment.NewLine Then Exit Sub
+            ' The piece after the last line end holds nothing but line-end characters.
+            If astr.Trim(Chr(13), Chr(10)) = "" Then Exit Sub
 
             ' Keeps one row beyond the row being written, so the next pasted line always has a
             ' target row.
@@ -790,9 +791,9 @@ Public Class frmQCal
         Dim x, y As Integer
 
         str = Clipboard.GetText
-        ' Text copied from a spreadsheet ends with CR LF, so the last piece is empty. Three copied
-        ' lines give four pieces and four rows, the last with one empty cell.
-        arrstr = str.Split(Chr(13))  'split the string into rows  (Chr(13) = vbCr)
+        ' Rows end with CR LF, LF or CR. The empty pieces between them, and after the line end that
+        ' ends a spreadsheet copy, add no row.
+        arrstr = str.Split(New Char() {Chr(13), Chr(10)}, StringSplitOptions.RemoveEmptyEntries)  'split the string into rows
 
         'This code fixed a defect in .4: Re did the way the code reads in xls data
         'if a cell is blanl from the xls snip. Bug Track 103
@@ -811,8 +812,6 @@ Public Class frmQCal
 
                 For x = 0 To strarr.Length - 1
 
-                    ' The LF that follows each CR lands at the start of the next row's first cell.
-                    ' It is stripped here so that cell holds only the value.
                     If strarr(x).ToString.Contains(Chr(10)) Then 'if one of the strings contains chr(10), then eliminate the chr(10).
                         strarr(x) = strarr(x).ToString.Replace(Chr(10), "") 'removes the chr(10)
 

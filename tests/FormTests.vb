@@ -111,30 +111,53 @@ Public Class GridTests
         End Using
     End Sub
 
+    Private Shared Function GridRows(grid As DataGridView) As String()
+        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Presses OK and compares intercept, its SE, slope, its SE, LD50 and log LD50.
+    ''' </summary>
+    Private Shared Sub AssertOkFits(form As frmQCal, ParamArray expected As String())
+        form.btnOK.PerformClick()
+        Assert.Equal(expected, {form.txtIntercept.Text, form.txtInterceptStdError.Text, form.txtSlope.Text,
+                                form.txtSlopeStdError.Text, form.txtLX50.Text, form.txtLogLX50.Text})
+    End Sub
+
     <Fact>
-    Public Sub CopyAndPasteGoThroughTheClipboard()
+    Public Sub CopyThenPasteGivesBackTheSelectedRows()
         Using form = ShowMainForm()
             form.dgDosis.ClearSelection()
-            form.dgDosis(0, 6).Selected = True
-            form.dgDosis(1, 6).Selected = True
+            For Each row In {6, 7}
+                For Each col In {0, 1, 2}
+                    form.dgDosis(col, row).Selected = True
+                Next
+            Next
             form.tsbGridCopy.PerformClick()
-            Assert.Equal("0.1" & vbTab & "36", Clipboard.GetText().Trim())
-
-            Clipboard.SetText("0.5" & vbTab & "3" & vbTab & "20" & vbCrLf & "1" & vbTab & "9" & vbTab & "20")
             form.tsbPaste.PerformClick()
-            Assert.Equal(2, form.dgDosis.RowCount)
-            Assert.Equal({"0.5", "3", "20", "1", "9", "20"},
-                         {form.dgDosis(0, 0).Value, form.dgDosis(1, 0).Value, form.dgDosis(2, 0).Value,
-                          form.dgDosis(0, 1).Value, form.dgDosis(1, 1).Value, form.dgDosis(2, 1).Value})
+            Assert.Equal({"0.1 36 60", "0.15 42 60"}, GridRows(form.dgDosis))
+        End Using
+    End Sub
 
-            ' Ctrl+V writes from the current cell on, adding rows as it needs them.
-            Clipboard.SetText("7" & vbTab & "1" & vbTab & "10" & vbCrLf & "8" & vbTab & "2" & vbTab & "10")
-            form.dgDosis.CurrentCell = form.dgDosis(0, 1)
+    <Fact>
+    Public Sub PasteOfSpreadsheetTextGivesItsRowsAndOkFitsThem()
+        Using form = ShowMainForm()
+            Clipboard.SetText("0.5" & vbTab & "1" & vbTab & "25" & vbCrLf & "1" & vbTab & "4" & vbTab & "25" & vbCrLf &
+                              "2" & vbTab & "12" & vbTab & "25" & vbCrLf & "4" & vbTab & "20" & vbTab & "25" & vbCrLf)
+            form.tsbPaste.PerformClick()
+            Assert.Equal({"0.5 1 25", "1 4 25", "2 12 25", "4 20 25"}, GridRows(form.dgDosis))
+            AssertOkFits(form, "-1.6364", "0.3768", "2.1998", "0.4329", "2.1041", "0.7439")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CtrlVWritesFromTheCurrentCellAndStopsAtTheLastLineEnd()
+        Using form = ShowMainForm()
+            Clipboard.SetText("0.3" & vbTab & "50" & vbTab & "60" & vbLf & "0.4" & vbTab & "55" & vbTab & "60" & vbLf)
+            form.dgDosis.CurrentCell = form.dgDosis(0, 5)
             Raise(form.dgDosis, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.V))
-            Assert.Equal("0.5", form.dgDosis(0, 0).Value)
-            Assert.Equal({7.0, 1, 10, 8, 2, 10},
-                         {CDbl(form.dgDosis(0, 1).Value), CDbl(form.dgDosis(1, 1).Value), CDbl(form.dgDosis(2, 1).Value),
-                          CDbl(form.dgDosis(0, 2).Value), CDbl(form.dgDosis(1, 2).Value), CDbl(form.dgDosis(2, 2).Value)})
+            Assert.Equal({"0.07 16 60", "0.3 50 60", "0.4 55 60", "0.15 42 60", "0.2 42 60"}, GridRows(form.dgDosis).Skip(4).ToArray())
+            AssertOkFits(form, "4.2880", "0.3725", "2.0320", "0.1628", "0.1212", "-2.1102")
         End Using
     End Sub
 
