@@ -22,6 +22,10 @@ Public Class ExperimentTests
         End Using
     End Sub
 
+    Private Shared Sub AssertNamesHoldToday(ParamArray names As String())
+        Assert.All(names, Sub(name) Assert.Contains(Date.Today.ToString("yyyy-MM-dd"), name))
+    End Sub
+
     <Fact>
     Public Sub DoseResponseReportFilesAndSuccessArray()
         Dim folder = ReportFolder()
@@ -38,6 +42,7 @@ Public Class ExperimentTests
         Assert.Equal({"0.5", "1", "2"}, time.Elements("Details").Select(Function(d) d.Element("Dosage").Value).ToArray())
         Assert.Equal({"25", "50", "75"}, time.Elements("Details").Select(Function(d) d.Element("Percent").Value).ToArray())
         AssertGraphWritten(folder, exp.pngGraphFileName)
+        AssertNamesHoldToday(exp.xmlDatasetFileName, exp.pngGraphFileName)
 
         Dim individuals = Path.Combine(folder, "individuals.txt")
         exp.WriteDoseSuccesArrayToFile(individuals)
@@ -60,6 +65,7 @@ Public Class ExperimentTests
         Assert.Equal({"10", "20"}, time.Elements("Details").Select(Function(d) d.Element("Time").Value).ToArray())
         Assert.Equal({"20", "60"}, time.Elements("Details").Select(Function(d) d.Element("Percent").Value).ToArray())
         AssertGraphWritten(folder, exp.pngGraphFileName)
+        AssertNamesHoldToday(exp.xmlDatasetFileName, exp.pngGraphFileName)
 
         Dim individuals = Path.Combine(folder, "individuals.txt")
         exp.WriteDoseSuccesArrayToFile(individuals)

@@ -696,8 +696,8 @@ Namespace IRMA
             ' The name joins expid, minutes and the date with no separators. Running the same
             ' experiment and time on the same day reuses the name and overwrites the earlier
             ' files.
-            xmlDatasetFileName_ = expid.ToString() & iMinutes_ & Format((Now.ToString), "yyyy-MM-dd") & ".xml"
-            pngGraphFileName_ = expid.ToString() & iMinutes_ & Format((Now.ToString), "yyyy-MM-dd") & ".png"
+            xmlDatasetFileName_ = expid.ToString() & iMinutes_ & Format(Now, "yyyy-MM-dd") & ".xml"
+            pngGraphFileName_ = expid.ToString() & iMinutes_ & Format(Now, "yyyy-MM-dd") & ".png"
 
             ' These paths must be set before the private writers run, because both writers read
             ' them rather than taking parameters.

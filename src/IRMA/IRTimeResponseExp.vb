@@ -566,9 +566,9 @@ Public Class IRTimeResponseExp
 #Region "Report Methods"
     Public Sub WriteReportFiles()
         xmlDatasetFileName_ = expid.ToString & dDose_ & _
-            Format(Now.ToString, "yyyy-MM-dd") & ".xml"
+            Format(Now, "yyyy-MM-dd") & ".xml"
         pngGraphFileName_ = expid.ToString & dDose_ & _
-            Format(Now.ToString, "yyyy-MM-dd") & ".png"
+            Format(Now, "yyyy-MM-dd") & ".png"
         xmlDatasetPath_ = sReportRoute & _
             "xml_datasources\" & xmlDatasetFileName_
         pngGraphPath_ = sReportRoute & _
