@@ -812,11 +812,6 @@ Public Class frmQCal
 
                 For x = 0 To strarr.Length - 1
 
-                    If strarr(x).ToString.Contains(Chr(10)) Then 'if one of the strings contains chr(10), then eliminate the chr(10).
-                        strarr(x) = strarr(x).ToString.Replace(Chr(10), "") 'removes the chr(10)
-
-                    End If
-
                     objDataGridView(x, y).Value = strarr(x)
 
                 Next
