@@ -577,7 +577,7 @@ Public Class BinaryLogisticRegression
         Dim Nu As Long
         Dim Pi As Long
 
-        Nu = N
+        Nu = N + 1
         Pi = P + Int_
         ' Redimension output variables
         ReDim Drop_(1, Pi - 1)
