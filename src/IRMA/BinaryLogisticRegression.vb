@@ -1288,12 +1288,10 @@ Public Class BinaryLogisticRegression
                     tied = WorkA(i, P)
                 End If
             Next i
-            If J_ <> -1 Then
-                Parray(Npat, 0) = Pd
-                Parray(Npat, 1) = tied
-                Parray(Npat, 2) = WorkA(N, P + 1)
-                Npat = Npat + 1
-            End If
+            Parray(Npat, 0) = Pd
+            Parray(Npat, 1) = tied
+            Parray(Npat, 2) = WorkA(N, P + 1)
+            Npat = Npat + 1
             WorkA = Nothing
             '
             Progress(0.65)
