@@ -1128,11 +1128,11 @@ Public Class BinaryLogisticRegression
 
         'Wald Test: statistic on Chi-square distribution with P degrees of freedom
         Wald_DF_ = Pi - Int_
-        Wald_P_ = StatDistributions.ChiSquareDistribution(Wald_Stat_, Wald_DF_)
+        Wald_P_ = StatDistributions.ChiSquareCDistribution(Wald_DF_, Wald_Stat_)
 
         'Score statistic chi-square with P degrees of freedom
         Score_DF_ = Pi - Int_
-        Score_P_ = StatDistributions.ChiSquareDistribution(Score_Stat_, Score_DF_)
+        Score_P_ = StatDistributions.ChiSquareCDistribution(Score_DF_, Score_Stat_)
         ' End Score statistic.
 
         'Free up some space
@@ -1151,7 +1151,7 @@ Public Class BinaryLogisticRegression
         If ((Log2LH1_ - Log2LH2_) < 0) Then
             LRP_ = 1
         Else
-            LRP_ = StatDistributions.ChiSquareDistribution(LRStat_, LRDF_)
+            LRP_ = StatDistributions.ChiSquareCDistribution(LRDF_, LRStat_)
         End If
         '***Hosmer and Lemeshow Statistic***
         If HL_Test_ = 1 Or MofA_ = 1 Then
@@ -1231,7 +1231,7 @@ Public Class BinaryLogisticRegression
             Next Ff
             ' Degrees of freedom are groups minus 2, so 10 groups give 8.
             HLDf_ = Class_ - 2
-            HLP_ = StatDistributions.ChiSquareDistribution(HL_Stat_, HLDf_)
+            HLP_ = StatDistributions.ChiSquareCDistribution(HLDf_, HL_Stat_)
         End If
         Progress(0.6)
         'Goodness of Fit test
@@ -1369,9 +1369,9 @@ Public Class BinaryLogisticRegression
                 PearsonP_ = 0
                 DevP_ = 0
                 PearsonDf_ = Npat - Pi
-                PearsonP_ = StatDistributions.ChiSquareDistribution(Pstat_, PearsonDf_)
+                PearsonP_ = StatDistributions.ChiSquareCDistribution(PearsonDf_, Pstat_)
                 DevDf_ = Npat - Pi
-                DevP_ = StatDistributions.ChiSquareDistribution(Deviance_, DevDf_)
+                DevP_ = StatDistributions.ChiSquareCDistribution(DevDf_, Deviance_)
                 On Error GoTo Err_Trap
             Else
                 Deviance_ = 0
