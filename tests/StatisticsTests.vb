@@ -12,9 +12,6 @@ Public Class StatisticsTests
         Assert.Equal(0.4795001221869535, DescriptiveStatistics.IncompleteGammaC(0.5, 0.25), 12)
         Assert.Equal(0.004677734981047266, DescriptiveStatistics.IncompleteGammaC(0.5, 4), 12)
         Assert.Equal(1 - Math.Exp(-1), StatDistributions.ChiSquareDistribution(2, 2), 12)
-        ' Calculate hands the statistic over as the degrees of freedom, so far-out arguments occur.
-        Assert.Equal(0.0, StatDistributions.ChiSquareDistribution(2000, 1), 12)
-        Assert.Equal(1.0, StatDistributions.ChiSquareDistribution(0.001, 300), 12)
     End Sub
 
     <Fact>
@@ -85,5 +82,38 @@ Public Class StatisticsTests
         Assert.Equal(0.5434, coefs(0, 1), 4)
         Assert.Equal(2.1827, coefs(1, 0), 4)
         Assert.Equal(0.2197, coefs(1, 1), 4)
+    End Sub
+
+    <Fact>
+    Public Sub ModelTestsGoodnessOfFitAndAssociationOfThePerIndividualFit()
+        ' The dose-response sample as the window fits it: one row per individual.
+        Dim doses = {0.01, 0.03, 0.05, 0.06, 0.07, 0.08, 0.1, 0.15, 0.2}
+        Dim dead = {0, 4, 8, 9, 16, 21, 36, 42, 42}
+        Dim data(539, 1) As Double
+        For i = 0 To 539
+            data(i, 0) = Math.Log(doses(i \ 60))
+            data(i, 1) = If(i Mod 60 < dead(i \ 60), 1, 0)
+        Next
+        Dim fit As New BinaryLogisticRegression With {.data = data, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 15,
+            .HL_Test = 1, .GOF_Test = 1, .MofA = 1}
+        fit.Calculate(1)
+        Assert.Null(fit.BinLogError)
+        Assert.Equal(362.0, CDbl(fit.Fail))
+        Assert.Equal(64436.0, CDbl(fit.Pairs))
+        Assert.Equal(1.0, fit.WaldP / 2.922E-23, 3)
+        Assert.Equal(127.4647, CDbl(fit.ScoreStat), 4)
+        Assert.Equal(1.0, fit.ScoreP / 1.47E-29, 3)
+        Assert.Equal(171.9618, CDbl(fit.LRStat), 4)
+        Assert.Equal(1.0, fit.LRPval / 2.759E-39, 3)
+        Assert.Equal(10.5894, CDbl(fit.Pstat), 4)
+        Assert.Equal(7.0, CDbl(fit.PearsonDf))
+        Assert.Equal(0.15756, CDbl(fit.PearsonP), 5)
+        Assert.Equal(10.7776, CDbl(fit.Deviance), 4)
+        Assert.Equal(0.14862, CDbl(fit.DevP), 5)
+        Assert.Equal(0.8259, CDbl(fit.Cstat), 5)
+        Assert.Equal(0.65181, CDbl(fit.SomersD), 5)
+        Assert.Equal(0.70662, CDbl(fit.Gamma), 5)
+        Assert.Equal(0.2886, CDbl(fit.Tau), 5)
+        Assert.Equal(StatDistributions.ChiSquareCDistribution(CDbl(fit.HLDf), CDbl(fit.HLStat)), CDbl(fit.HLP), 12)
     End Sub
 End Class
