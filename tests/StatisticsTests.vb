@@ -115,5 +115,14 @@ Public Class StatisticsTests
         Assert.Equal(0.70662, CDbl(fit.Gamma), 5)
         Assert.Equal(0.2886, CDbl(fit.Tau), 5)
         Assert.Equal(StatDistributions.ChiSquareCDistribution(CDbl(fit.HLDf), CDbl(fit.HLStat)), CDbl(fit.HLP), 12)
+
+        ' A second call on the same instance starts its sums afresh.
+        fit.data = data
+        fit.Calculate(1)
+        Assert.Null(fit.BinLogError)
+        Assert.Equal(178.0, CDbl(fit.SuccessW))
+        Assert.Equal(171.9618, CDbl(fit.LRStat), 4)
+        Assert.Equal(10.5894, CDbl(fit.Pstat), 4)
+        Assert.Equal(0.8259, CDbl(fit.Cstat), 5)
     End Sub
 End Class

@@ -562,6 +562,8 @@ Public Class BinaryLogisticRegression
         Dim Increment As Double
 
         On Error GoTo Err_Trap
+        ' A new call starts without the error of an earlier one.
+        Error_ = Nothing
         ' Check inputs
         'If maxiter is set to zero. Set it to 25.
         If MaxIter_ = 0 Then
@@ -793,7 +795,17 @@ Public Class BinaryLogisticRegression
         Dim WorkInv(,) As Double = Nothing
         Dim FirstWorks() As Double = Nothing
         Dim FirstB() As Double = Nothing
+        ' The sums below start from 0, as on the first call on this instance.
         Success_ = 0
+        SuccessW_ = 0
+        Log2LH2_ = 0
+        Wald_Stat_ = 0
+        Score_Stat_ = 0
+        HL_Stat_ = 0
+        Deviance_ = 0
+        Pstat_ = 0
+        NC_ = 0
+        Ties_ = 0
         'Store the responses and the design matrices.
         For i = 0 To N
             Resp = Data_(i, NewP)
