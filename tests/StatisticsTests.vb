@@ -125,4 +125,37 @@ Public Class StatisticsTests
         Assert.Equal(10.5894, CDbl(fit.Pstat), 4)
         Assert.Equal(0.8259, CDbl(fit.Cstat), 5)
     End Sub
+
+    <Fact>
+    Public Sub ScoringEndsWithTheLikelihoodItReached()
+        ' The sample per individual, stopped after two passes: -2LogL, AIC and the likelihood
+        ' ratio come from the last accepted pass.
+        Dim doses = {0.01, 0.03, 0.05, 0.06, 0.07, 0.08, 0.1, 0.15, 0.2}
+        Dim dead = {0, 4, 8, 9, 16, 21, 36, 42, 42}
+        Dim data(539, 1) As Double
+        For i = 0 To 539
+            data(i, 0) = Math.Log(doses(i \ 60))
+            data(i, 1) = If(i Mod 60 < dead(i \ 60), 1, 0)
+        Next
+        Dim fit As New BinaryLogisticRegression With {.data = data, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 2}
+        fit.Calculate(1)
+        Dim history(,) As Double = fit.IterHist
+        Assert.Equal(history(1, 1), CDbl(fit.Log2LH2))
+        Assert.Equal(history(1, 1) + 4, CDbl(fit.AIC), 9)
+        Assert.Equal(history(1, 0) - history(1, 1), CDbl(fit.LRStat), 9)
+
+        ' Here the last full step raises -2LogL by rounding alone, about 1E-11: the fit has
+        ' converged and must say so rather than report a diverging algorithm.
+        Dim close(,) As Double = {{1.7406568842663694, 1}, {1.3280163460075931, 1}, {1.3194297548939611, 1},
+            {1.4796511118671165, 1}, {0.2489309600782259, 1}, {1.0900832075113818, 1}, {-1.3588509109610929, 0},
+            {-1.210028241951963, 0}, {1.7582416943079986, 1}, {-0.53835208645945043, 0}, {-1.4671359786145091, 0},
+            {1.2899878524662869, 1}, {0.9559533460791938, 1}, {-0.32996458296196751, 1}, {0.16619942810675115, 1},
+            {1.8823516629088446, 1}, {1.960585070755605, 1}, {1.8914910628886386, 1}, {-0.568732784394516, 1},
+            {0.03284351063558999, 1}}
+        fit = New BinaryLogisticRegression With {.data = close, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 15}
+        fit.Calculate(1)
+        Dim coefs(,) As Double = fit.Coefs
+        Assert.Null(fit.BinLogError)
+        Assert.Equal(11.2142, coefs(1, 0), 4)
+    End Sub
 End Class

@@ -904,7 +904,10 @@ Public Class BinaryLogisticRegression
             IterHist_(0, Iter - 1) = Iter - 1
             IterHist_(1, Iter - 1) = Log2LH2_
             'Step 4
-            If Iter = 1 Or Log2LH2_ < H2 Then
+            ' A full step that changes -2LogL by less than the criterion has converged, even when
+            ' rounding leaves the value a little above H2.
+            If Iter = 1 Or Log2LH2_ < H2 Or _
+                (lambda = 1 And Abs(Log2LH2_ - H2) < Convg_ * Abs(H2)) Then
                 If lambda = 1 And H2 > 0 Then
                     If Abs(Log2LH2_ - H2) / Abs(H2) < Convg_ Then Converged = True
                 End If
@@ -938,7 +941,7 @@ Public Class BinaryLogisticRegression
                 'CHOLESKY returns the lower triangular matrix
                 CholFactor = CHOLESKY(Work, Fault)
                 If Fault <> 0 Then
-                    CholFactor = PosDef(Work)
+                    Work = PosDef(Work)
                     CholFactor = CHOLESKY(Work, Fault)
                 End If
                 'Step 9
@@ -963,7 +966,7 @@ Public Class BinaryLogisticRegression
                 Next j
                 'Step 11
                 If HStep_ Then
-                    lambda = 0.5
+                    lambda = lambda / 2.0
                 Else
                     ' LSearch chooses the step by interpolating -2LogL values. When it raises an
                     ' error, the step is halved instead.
@@ -994,6 +997,9 @@ Public Class BinaryLogisticRegression
             ' End the Fisher scoring algorithm
         Next Iter
 
+        ' Step 15 cleared Log2LH2_ when the loop ran out. H2 holds the last accepted value, as it
+        ' does on convergence.
+        Log2LH2_ = H2
         ' Working Array is no longer needed.
         Workf = Nothing
         ' Trims the history to the passes run. When the loop ran to completion, Iter is MaxIter_ +
@@ -1613,15 +1619,15 @@ Err_Trap:
     Private Function QSEP(ByRef Sep As Double, ByRef n As Long) As Boolean
         QSEP = False
         Dim crit As Double
-        ' crit is the share of clamped probabilities, and a share of 1E-4 or more aborts. For
-        ' example, a single clamped case among 500 gives 0.002.
+        ' crit is the share of clamped probabilities. A share of 0.05 or more aborts, and one of 1E-4
+        ' or more asks whether to go on. For example, a single clamped case among 500 gives 0.002.
         crit = Sep / n
-        If crit >= 0.0001 Then
+        If crit >= 0.05 Then
             MsgBox("Complete separation of data points.  Maximum " & Chr(13) & "likelihood estimates may not exist." & Chr(13) & Chr(13) & "Procedure aborting.", MsgBoxStyle.Exclamation, "ERROR!")
             QSEP = True
             Exit Function
-        ElseIf crit >= 0.05 Then
-            If MsgBox("Quasi-separation of the iterative algorithm." & Chr(13) & Chr(13) & "Results may be misleading.", MsgBoxStyle.OkOnly, "Continue?") = MsgBoxResult.No Then
+        ElseIf crit >= 0.0001 Then
+            If MsgBox("Quasi-separation of the iterative algorithm." & Chr(13) & Chr(13) & "Results may be misleading.", MsgBoxStyle.YesNo, "Continue?") = MsgBoxResult.No Then
                 QSEP = True
                 Exit Function
             End If
@@ -1921,6 +1927,7 @@ Err_Trap:
 
         'Compute initial values for iterative calculation
         If a1 = 1 Then
+            Tau = 0
             For k = 0 To UBound(Grad)
                 Tau += Grad(k) * Delta(k)
             Next k
