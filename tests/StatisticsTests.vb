@@ -127,6 +127,41 @@ Public Class StatisticsTests
     End Sub
 
     <Fact>
+    Public Sub GoodnessOfFitFindsEachCovariatePatternOnceWhateverTheRowOrder()
+        ' Grouped counts entered from the highest dose down, the first group smaller than the last.
+        Dim doses = {4.0, 2.0, 1.0}
+        Dim batch = {4, 6, 8}
+        Dim dead = {3, 3, 1}
+        Dim data(17, 1) As Double
+        Dim row = 0
+        For g = 0 To 2
+            For k = 0 To batch(g) - 1
+                data(row, 0) = Math.Log(doses(g))
+                data(row, 1) = If(k < dead(g), 1, 0)
+                row += 1
+            Next
+        Next
+        Dim fit As New BinaryLogisticRegression With {.data = data, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 15, .GOF_Test = 1}
+        fit.Calculate(1)
+        Assert.Equal(1.0, CDbl(fit.PearsonDf))
+        Assert.Equal(0.1404, CDbl(fit.Pstat), 4)
+        Assert.Equal(0.1393, CDbl(fit.Deviance), 4)
+    End Sub
+
+    <Fact>
+    Public Sub DroppingAConstantPredictorLeavesTheCallersData()
+        Dim data(9, 1) As Double
+        For i = 0 To 9
+            data(i, 0) = 2
+            data(i, 1) = i Mod 2
+        Next
+        Dim fit As New BinaryLogisticRegression With {.data = data, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 15}
+        fit.Calculate(1)
+        Assert.NotNull(fit.DroppedVars)
+        Assert.All(Enumerable.Range(0, 10), Sub(i) Assert.Equal(2.0, data(i, 0)))
+    End Sub
+
+    <Fact>
     Public Sub ScoringEndsWithTheLikelihoodItReached()
         ' The sample per individual, stopped after two passes: -2LogL, AIC and the likelihood
         ' ratio come from the last accepted pass.

@@ -669,6 +669,8 @@ Public Class BinaryLogisticRegression
 
         ' Remove variables with zero variance or highly collinear
         If j > 0 Then
+            ' The columns are compacted in a copy, so the caller's array keeps its values.
+            Data_ = Data_.Clone()
             ReDim ShortCorr(P - j, P - j)
             ReDim ShortCov(P - j, P - j)
             k = 0
@@ -1885,7 +1887,11 @@ Err_Trap:
                 Else 'New value encountered
                     nx = n
                     If xL > 1 Then '(...Not less than 2...)
-                        If (q + 1) >= UBound(col) Then Exit For
+                        If (q + 1) >= UBound(col) Then
+                            ' No run after this one is sorted either, so none is left to the tail.
+                            xL = 1
+                            Exit For
+                        End If
                         'Recursive call for evaluation of the next column.
                         Sort_j(ip, (l - xL), l - 1, q + 1, col, p)
                         xL = 1
