@@ -241,6 +241,7 @@ Namespace IRMA
             Dim k As Integer
             Dim ini As Integer
 
+            doseSuccesArray_.iNumObs = 0
             For iiDose = 0 To iNumDoses_ - 1
 
                 ' iNumObs is the sum of all batch sizes, which is one slot per individual.
@@ -332,7 +333,7 @@ Namespace IRMA
                 Next
                 DSA.Close()
             Catch e As Exception
-                MsgBox(e, MsgBoxStyle.Critical)
+                MsgBox(e.Message, MsgBoxStyle.Critical)
             End Try
 
         End Sub
@@ -592,7 +593,9 @@ Namespace IRMA
             ' Aqui se borra la grafica
             '----------------------------------------------------------------------------------
 
-            zg1.CreateGraphics.Clear(Color.White)
+            Using screen As Graphics = zg1.CreateGraphics()
+                screen.Clear(Color.White)
+            End Using
 
             zg1.GraphPane.CurveList.Clear()
             zg1.GraphPane.GraphObjList.Clear()
@@ -687,6 +690,8 @@ Namespace IRMA
             ' on a form to produce the PNG.
             pane.Draw(g)
             oBitmap.Save(pngGraphPath_, System.Drawing.Imaging.ImageFormat.Png)
+            g.Dispose()
+            oBitmap.Dispose()
 
         End Sub
 

@@ -217,8 +217,8 @@ Public Class IRTimeResponseExp
     ''' </summary>
     Public Sub MakeDoseSuccesArray(Optional ByRef log As Boolean = False)
         Dim i, j, k, l As Integer
-        ' iNumObs is added onto its current value, so the arrays are sized from the count the
-        ' structure already holds plus all batch sizes.
+        ' iNumObs starts from 0 and adds every batch size, one slot per individual.
+        timeSuccesArray_.iNumObs = 0
         For i = 0 To iNumTimeIntervals_ - 1
             timeSuccesArray_.iNumObs += iBatch_(i)
         Next
@@ -282,7 +282,7 @@ Public Class IRTimeResponseExp
             Next
             fileWriter.Close()
         Catch ex As Exception
-            MsgBox(ex, MsgBoxStyle.Critical)
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
     ''' <summary>
@@ -484,7 +484,9 @@ Public Class IRTimeResponseExp
         Dim list1 As New PointPairList
         Dim list2 As New PointPairList
 
-        zg1.CreateGraphics().Clear(Color.White)
+        Using screen As Graphics = zg1.CreateGraphics()
+            screen.Clear(Color.White)
+        End Using
         Me.zg1.GraphPane.CurveList.Clear()
         CType(Me.zg1.GraphPane.GraphObjList, GraphObjList).Clear()
         Dim rec As RectangleF
@@ -560,6 +562,8 @@ Public Class IRTimeResponseExp
         pane.Draw(g)
 
         bmp.Save(pngGraphPath_, Imaging.ImageFormat.Png)
+        g.Dispose()
+        bmp.Dispose()
     End Sub
 #End Region
 
