@@ -476,7 +476,7 @@ Public Class frmQCal
             ' not blocked by ReadOnly.
             PasteData()
 
-        ElseIf e.KeyCode = Keys.C And e.Control Then
+        ElseIf e.KeyCode = Keys.C And e.Control AndAlso dgDosis.GetClipboardContent IsNot Nothing Then
             Clipboard.SetDataObject(dgDosis.GetClipboardContent)
 
         End If
@@ -698,6 +698,7 @@ Public Class frmQCal
                 CreateXLMSS(filename, "IRMA outfile", dt)
             End If
         End If
+        saveFileDialog1.Dispose()
 
 
     End Sub
@@ -727,6 +728,8 @@ Public Class frmQCal
         '------------------------------------------------------------------------------ 
         'Get Column index and row index of current selected cell in the DGV
         '------------------------------------------------------------------------------
+        ' An erased grid has no current cell to paste at.
+        If dgDosis.CurrentCell Is Nothing Then Exit Sub
         iColIndex = dgDosis.CurrentCell.ColumnIndex
         iRowIndex = dgDosis.CurrentCell.RowIndex
 
@@ -772,7 +775,8 @@ Public Class frmQCal
     Private Sub tsbCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles tsbGridCopy.Click
 
-
+        ' With no cell selected, as in an erased grid, there is nothing to copy.
+        If dgDosis.GetClipboardContent Is Nothing Then Exit Sub
         Clipboard.SetDataObject(dgDosis.GetClipboardContent)
     End Sub
 
@@ -868,12 +872,14 @@ Public Class frmQCal
                 runDRCalculations()
             End If
 
-            ' Reached only when the run completes. An exception skips these, and the buttons keep
-            ' their previous state.
+            ' Reached only when the run completes. After an exception both stay off, since the
+            ' experiment object holds only part of that run.
             tsbExcelCreate.Enabled = True
             btnModeling.Enabled = True
         Catch ex As Exception
-            MsgBox("You should not be seeing this. Bad programer, bad!", MsgBoxStyle.Critical)
+            tsbExcelCreate.Enabled = False
+            btnModeling.Enabled = False
+            MsgBox("You should not be seeing this. Bad programer, bad!" & vbCr & vbCr & ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -986,6 +992,7 @@ Public Class frmQCal
         stats = New frmQCalStats(objTKer, iExpType)
         stats.Tag = iExpType
         stats.ShowDialog()
+        stats.Dispose()
 
     End Sub
 

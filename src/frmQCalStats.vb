@@ -31,7 +31,7 @@ Public Class frmQCalStats
     End Sub
 
     Private Sub frmQCalStats_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        txtXValue.Text = "0.5"
+        txtXValue.Text = CStr(0.5)
         tbrResponseValue.Value = 50
 
         txtYAdjValue.Text = getPredictedY(myResExp.dModelIntercept, myResExp.dModelSlope, CDbl(txtXValue.Text))

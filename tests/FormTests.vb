@@ -108,6 +108,12 @@ Public Class GridTests
         Using form = ShowMainForm()
             form.tsbErase.PerformClick()
             Assert.Equal(0, form.dgDosis.RowCount)
+
+            ' Copy and Ctrl+V on the erased grid find no cell and leave it empty.
+            Clipboard.SetText("0.3" & vbTab & "50" & vbTab & "60" & vbLf & "0.4" & vbTab & "55" & vbTab & "60" & vbLf)
+            form.tsbGridCopy.PerformClick()
+            Raise(form.dgDosis, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.V))
+            Assert.Equal(0, form.dgDosis.RowCount)
         End Using
     End Sub
 
@@ -233,6 +239,18 @@ Public Class ResultTests
                 Assert.Equal("0.9", stats.txtXValue.Text)
                 Assert.Equal(-1.214, CDbl(stats.txtYAdjValue.Text), 4)
             End Using
+
+            ' Where the decimal separator is a comma, the dialog opens at 0,5 all the same.
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                Using stats As New frmQCalStats(PrivateField(form, "myDoseResExp"), 0)
+                    stats.Show()
+                    Assert.Equal(-2.2207, CDbl(stats.txtYAdjValue.Text), 4)
+                End Using
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
         End Using
     End Sub
 
