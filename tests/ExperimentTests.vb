@@ -104,4 +104,21 @@ Public Class ExperimentTests
         Assert.Equal("Error", Qcal.DDSS.GetXMLSSDataType(table.Columns("l"), 5L))
         Assert.Equal("Error", Qcal.DDSS.GetXMLSSDataType(table.Columns("n"), Nothing))
     End Sub
+
+    <Fact>
+    Public Sub EpiWeeksPolygonsAndTheBlankedDatePicker()
+        ' 2014 has 53 epi weeks; 2019 ends in week 1 of 2020.
+        Assert.Equal(53, Qcal.DDSS.EpidemiologicalWeek(#12/31/2014#))
+        Assert.Equal(1, Qcal.DDSS.EpidemiologicalWeek(#12/31/2019#))
+        ' A counter-clockwise square, and a triangle a thousandth of a degree across.
+        Assert.True(Qcal.DDSS.InsidePolygon("0.5@0.5", "0,0@1,0@1,1@0,1"))
+        Assert.False(Qcal.DDSS.InsidePolygon("2@0.5", "0,0@1,0@1,1@0,1"))
+        Assert.True(Qcal.DDSS.InsidePolygon("0.0002@0.0002", "0,0@0.001,0@0,0.001"))
+        Using picker As New DateTimePicker With {.Format = DateTimePickerFormat.Short}
+            Qcal.DDSS.NullifyDateTimePicker(picker, Keys.Delete)
+            Assert.Equal(" ", picker.CustomFormat)
+            Qcal.DDSS.NullifyDateTimePicker(picker, Keys.D1)
+            Assert.Equal(DateTimePickerFormat.Short, picker.Format)
+        End Using
+    End Sub
 End Class

@@ -81,7 +81,7 @@ Module mdlFunctions
 
     ''' <summary>
     ''' Week 1 holds days 1 to 7 counted from dateFirstEpiDay of the date's calendar year. Day 8
-    ''' starts week 2, and day 364 is week 52.
+    ''' starts week 2, day 364 is week 52, and days 365 to 371 are week 53 of a year that has one.
     ''' </summary>
     Public Function EpidemiologicalWeek(ByVal dtDate As Date) As Integer
         Dim fdate As Date
@@ -99,11 +99,15 @@ Module mdlFunctions
 
                 iEpiWeek = Math.Ceiling(idays / 7)
 
-            ' Day 365 onward is treated as week 1 of the next epi year, so no week above 52 is
-            ' ever returned.
+            ' Day 365 onward is week 53 until the next epi year begins, and week 1 of that year from
+            ' then on.
             Case Is > 364
 
-                iEpiWeek = 1
+                If dtDate < dateFirstEpiDay(iYear + 1) Then
+                    iEpiWeek = 53
+                Else
+                    iEpiWeek = 1
+                End If
 
         End Select
 
@@ -310,15 +314,15 @@ Module mdlFunctions
     End Function
 
     ''' <summary>
-    ''' Returns the angle of (adj, opp) in the range -π to π. An adj within 0.0001 of zero is
-    ''' treated as ±π/2, so (0, 0) gives π/2.
+    ''' Returns the angle of (adj, opp) in the range -π to π. An adj of zero is treated as ±π/2,
+    ''' so (0, 0) gives π/2.
     ''' </summary>
     Function ATan2(ByVal opp As Double, ByVal adj As Double) As Double
         ' Our result
         Dim result As Double
 
         ' Prevent division by zero.
-        If Math.Abs(adj) < 0.0001 Then
+        If adj = 0 Then
             result = Math.PI / 2
         Else
             result = Math.Abs(Math.Atan(opp / adj))
@@ -416,15 +420,17 @@ Module mdlFunctions
             b = 0.0
             c = 0.0
 
-            Dif = AngleBetweenTwoLines(xp, yp, pi, pj, X2, Y2)
+            ' The angle each edge subtends at the test point.
+            Dif = AngleBetweenTwoLines(pi, pj, xp, yp, X2, Y2)
 
             dAngleSum += Dif
 
             counter = counter + 1
 
         End While
-        ' Adds the angle at the last vertex toward the first one, closing the ring.
-        Dif = AngleBetweenTwoLines(xp, yp, X2, Y2, X1, Y1)
+        ' Adds the angle that the edge from the last vertex back to the first subtends, closing the
+        ' ring.
+        Dif = AngleBetweenTwoLines(X2, Y2, xp, yp, X1, Y1)
         dAngleSum += Dif
         ' The point counts as inside only when the summed signed angles come within 0.01 rad of
         ' +2π. Any other total, including one near -2π, returns False.
@@ -467,21 +473,23 @@ Module mdlFunctions
     ''' </summary>
     Function NullifyDateTimePicker(ByVal dtPicker As Object, ByVal DelKey As System.Windows.Forms.Keys) As System.Object
         Dim dtMin As Date = dtPicker.MinDate
-        Dim strFormat As String
-        Dim dtFormat As DateTimePickerFormat
-        Dim blnSaveCustFormat As Boolean = False
+        ' Kept between calls: the Delete key blanks the picker, and the next other key restores it.
+        Static strFormat As String
+        Static dtFormat As DateTimePickerFormat
+        Static blnSaveCustFormat As Boolean = False
 
-        If Not blnSaveCustFormat Then
-            dtFormat = dtPicker.Format
-            strFormat = dtPicker.CustomFormat
-            blnSaveCustFormat = True
-        End If
+        If DelKey = Keys.Delete Then
+            If Not blnSaveCustFormat Then
+                dtFormat = dtPicker.Format
+                strFormat = dtPicker.CustomFormat
+                blnSaveCustFormat = True
+            End If
 
-        'Set the display to a space. 
-        dtPicker.Format = DateTimePickerFormat.Custom
-        dtPicker.CustomFormat = " "
+            'Set the display to a space. 
+            dtPicker.Format = DateTimePickerFormat.Custom
+            dtPicker.CustomFormat = " "
 
-        If blnSaveCustFormat Then
+        ElseIf blnSaveCustFormat Then
             dtPicker.Format = dtFormat
             dtPicker.CustomFormat = strFormat
             blnSaveCustFormat = False
