@@ -84,9 +84,10 @@ Public Class StatisticsTests
         Assert.Equal(0.2197, coefs(1, 1), 4)
     End Sub
 
-    <Fact>
-    Public Sub ModelTestsGoodnessOfFitAndAssociationOfThePerIndividualFit()
-        ' The dose-response sample as the window fits it: one row per individual.
+    ''' <summary>
+    ''' The dose-response sample as the window fits it: one row per individual.
+    ''' </summary>
+    Private Shared Function PerIndividualSample() As Double(,)
         Dim doses = {0.01, 0.03, 0.05, 0.06, 0.07, 0.08, 0.1, 0.15, 0.2}
         Dim dead = {0, 4, 8, 9, 16, 21, 36, 42, 42}
         Dim data(539, 1) As Double
@@ -94,6 +95,12 @@ Public Class StatisticsTests
             data(i, 0) = Math.Log(doses(i \ 60))
             data(i, 1) = If(i Mod 60 < dead(i \ 60), 1, 0)
         Next
+        Return data
+    End Function
+
+    <Fact>
+    Public Sub ModelTestsGoodnessOfFitAndAssociationOfThePerIndividualFit()
+        Dim data = PerIndividualSample()
         Dim fit As New BinaryLogisticRegression With {.data = data, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 15,
             .HL_Test = 1, .GOF_Test = 1, .MofA = 1}
         fit.Calculate(1)
@@ -165,13 +172,7 @@ Public Class StatisticsTests
     Public Sub ScoringEndsWithTheLikelihoodItReached()
         ' The sample per individual, stopped after two passes: -2LogL, AIC and the likelihood
         ' ratio come from the last accepted pass.
-        Dim doses = {0.01, 0.03, 0.05, 0.06, 0.07, 0.08, 0.1, 0.15, 0.2}
-        Dim dead = {0, 4, 8, 9, 16, 21, 36, 42, 42}
-        Dim data(539, 1) As Double
-        For i = 0 To 539
-            data(i, 0) = Math.Log(doses(i \ 60))
-            data(i, 1) = If(i Mod 60 < dead(i \ 60), 1, 0)
-        Next
+        Dim data = PerIndividualSample()
         Dim fit As New BinaryLogisticRegression With {.data = data, .Alpha = 0.05, .Convg = 0.00000001, .Maxiter = 2}
         fit.Calculate(1)
         Dim history(,) As Double = fit.IterHist
