@@ -6,7 +6,7 @@ Namespace IRMA
 ''' Fits the model in Calculate and scores new values in Estimate. Set data, the optional weights
 ''' and the flags, then call Calculate(1) for a model with an intercept or Calculate(0) without one.
 ''' Failures are reported through BinLogError rather than raised. Calculate can also show modal
-''' message boxes, and one of them waits for a Yes/No answer.
+''' message boxes, and two of them wait for a Yes/No answer.
 ''' </summary>
 Public Class BinaryLogisticRegression
     'Performs binary logistic regression.
@@ -248,7 +248,7 @@ Public Class BinaryLogisticRegression
     ' Default setting is False
     Public WriteOnly Property HStep() As Object
         Set(ByVal value As Object)
-            ' When True, every rejected step uses lambda = 0.5 instead of the line search.
+            ' When True, each rejected step halves lambda instead of using the line search.
             HStep_ = value
         End Set
     End Property
