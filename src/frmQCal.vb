@@ -476,8 +476,8 @@ Public Class frmQCal
             ' not blocked by ReadOnly.
             PasteData()
 
-        ElseIf e.KeyCode = Keys.C And e.Control AndAlso dgDosis.GetClipboardContent IsNot Nothing Then
-            Clipboard.SetDataObject(dgDosis.GetClipboardContent)
+        ElseIf e.KeyCode = Keys.C And e.Control Then
+            tsbCopy_Click(sender, e)
 
         End If
 
