@@ -483,7 +483,7 @@ Public Class frmQCal
 
     End Sub
 
-    Private Sub frmDoseResQCal_Load(ByVal sender As System.Object, _
+    Private Sub frmQCal_Load(ByVal sender As System.Object, _
     ByVal e As System.EventArgs) Handles MyBase.Load
 
         loadDoseResponseSampleData()
@@ -637,8 +637,8 @@ Public Class frmQCal
     Public Function getGridData(ByVal column As Integer, Optional ByRef getDouble As Boolean = False)
         'Instead of Parselist
         Dim i, iActualNumRows As Integer
-        Dim idummyi() As Integer
-        Dim idummyd() As Double
+        Dim iColumnValues() As Integer
+        Dim dColumnValues() As Double
 
         iActualNumRows = 0
         For Each row As DataGridViewRow In dgDosis.Rows
@@ -650,22 +650,22 @@ Public Class frmQCal
 
         ' ReDim takes an upper bound, so each array has iActualNumRows + 1 elements and the last
         ' one stays 0. For example, 9 rows give indices 0 to 9. Callers loop only to RowCount - 1.
-        ReDim idummyi(iActualNumRows)
-        ReDim idummyd(iActualNumRows)
+        ReDim iColumnValues(iActualNumRows)
+        ReDim dColumnValues(iActualNumRows)
 
         For i = 0 To iActualNumRows - 1
             If getDouble = False Then
                 ' CType of Nothing gives 0. Non-numeric text throws InvalidCastException. Text
                 ' with a fraction is rounded to even, so "4.5" gives 4 and "5.5" gives 6.
-                idummyi(i) = CType(dgDosis(column - 1, i).Value, Integer)
+                iColumnValues(i) = CType(dgDosis(column - 1, i).Value, Integer)
             Else
-                idummyd(i) = CType(dgDosis(column - 1, i).Value, Double)
+                dColumnValues(i) = CType(dgDosis(column - 1, i).Value, Double)
             End If
         Next
         If getDouble = False Then
-            Return idummyi
+            Return iColumnValues
         End If
-        Return idummyd
+        Return dColumnValues
     End Function
 
     Private Sub tsbExcelCreate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
@@ -971,25 +971,25 @@ Public Class frmQCal
         btnOK.Enabled = True
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+    Private Sub btnModeling_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles btnModeling.Click
 
         'run current exp through  and give data to fromQcalStats
 
         Dim stats As frmQCalStats
-        Dim objTKer As Object
+        Dim objResponseExp As Object
 
-        objTKer = New Object
+        objResponseExp = New Object
 
         ' The experiment object is passed as Object. The custom values dialog gets the type both
         ' as an argument and in Tag.
         If iExpType = 0 Then
-            objTKer = myDoseResExp
+            objResponseExp = myDoseResExp
         ElseIf iExpType = 1 Then
-            objTKer = myTimeResExp
+            objResponseExp = myTimeResExp
         End If
 
-        stats = New frmQCalStats(objTKer, iExpType)
+        stats = New frmQCalStats(objResponseExp, iExpType)
         stats.Tag = iExpType
         stats.ShowDialog()
         stats.Dispose()

@@ -22,12 +22,12 @@ Public Class frmQCalStats
     End Sub
 
     Private Sub tbrResponseValue_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbrResponseValue.Scroll
-        Dim myFinalSlope As Double = 0D
+        Dim myResponseValue As Double = 0D
 
         txtXValue.Text = CStr(tbrResponseValue.Value / 100)
-        myFinalSlope = tbrResponseValue.Value / 100
+        myResponseValue = tbrResponseValue.Value / 100
 
-        txtYAdjValue.Text = getPredictedY(myResExp.dModelIntercept, myResExp.dModelSlope, myFinalSlope)
+        txtYAdjValue.Text = getPredictedY(myResExp.dModelIntercept, myResExp.dModelSlope, myResponseValue)
     End Sub
 
     Private Sub frmQCalStats_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
