@@ -695,7 +695,7 @@ Public Class frmQCal
 
             If Not filename Is Nothing Then
 
-                CreateXLMSS(filename, "IRMA outfile", dt)
+                CreateXMLSS(filename, "IRMA outfile", dt)
             End If
         End If
         saveFileDialog1.Dispose()

@@ -189,7 +189,7 @@ Public Class ResultTests
 
     Private Shared Function ExportedRows(table As DataTable) As List(Of String())
         Dim path = IO.Path.GetTempFileName()
-        Qcal.DDSS.CreateXLMSS(path, "IRMA outfile", table)
+        Qcal.DDSS.CreateXMLSS(path, "IRMA outfile", table)
         Dim book = XDocument.Load(path)
         File.Delete(path)
         Assert.Equal("IRMA outfile", book.Root.Element(ss + "Worksheet").Attribute(ss + "Name").Value)

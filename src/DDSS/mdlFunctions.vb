@@ -501,7 +501,7 @@ Module mdlFunctions
     ''' Writes a single-sheet SpreadsheetML workbook: a header row of column names, then one row per
     ''' data row. If the file cannot be created, a message box is shown and nothing is written.
     ''' </summary>
-    Public Sub CreateXLMSS(ByVal sOutputFilePath As String, ByVal sSheetName As String, ByVal dtableDatatable As DataTable)
+    Public Sub CreateXMLSS(ByVal sOutputFilePath As String, ByVal sSheetName As String, ByVal dtableDatatable As DataTable)
 
         Dim dtTable As DataTable
         Dim i As Integer
@@ -629,7 +629,7 @@ Module mdlFunctions
     ''' Int32, Decimal and finite Double map to Number. Any other numeric type, such as Int64 or
     ''' Single, falls to Error and is exported as #VALUE!.
     ''' </summary>
-    Public Function GetXMLSSDataType(ByVal sDataType As DataColumn, ByVal value As Object) As String
+    Public Function GetXMLSSDataType(ByVal dcColumn As DataColumn, ByVal value As Object) As String
         ' Exit if there is no data value
         If value Is Nothing Then
             Return ("Error")
@@ -643,7 +643,7 @@ Module mdlFunctions
         Dim DoubleValue As Double
 
         ' Return the appropriate type
-        Select Case sDataType.DataType.ToString()
+        Select Case dcColumn.DataType.ToString()
             Case "System.Int32"
                 Return ("Number")
             Case "System.Decimal"
