@@ -341,7 +341,7 @@ Namespace IRMA
 
         ''' <summary>
         ''' Uses the natural log. A dose of 0 gives -Infinity and a negative dose gives NaN. This
-        ''' must run before MakeOutputDataTable and WriteDoseReponseGraph, which read dLogDose_.
+        ''' must run before MakeOutputDataTable and WriteDoseResponseGraph, which read dLogDose_.
         ''' </summary>
         Public Sub CalculateLogOfDose()
 
@@ -567,7 +567,7 @@ Namespace IRMA
 
         End Sub
 
-        Private Sub WriteDoseReponseGraph()
+        Private Sub WriteDoseResponseGraph()
 
             Dim CurveObj As ZedGraph.LineItem
             Dim CurveObjModel As ZedGraph.LineItem
@@ -712,7 +712,7 @@ Namespace IRMA
             Try
                 ' The graph is written first. If it throws, the XML is not written, and the catch
                 ' below only shows a message.
-                WriteDoseReponseGraph()
+                WriteDoseResponseGraph()
                 WriteXMLDataset()
 
             Catch e As Exception

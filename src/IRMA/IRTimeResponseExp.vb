@@ -473,7 +473,7 @@ Public Class IRTimeResponseExp
     ''' as PNG to pngGraphPath_. The pane rectangle is set to the bitmap size so the drawing fills
     ''' it.
     ''' </summary>
-    Private Sub WriteDoseReponseGraph()
+    Private Sub WriteTimeResponseGraph()
         Dim i As Integer = 0
         Dim crvLine As LineItem
         Dim xsize1(1), y(1) As Double
@@ -580,7 +580,7 @@ Public Class IRTimeResponseExp
         ' The graph is written before the XML, whose Image element names the PNG. If the graph
         ' fails, the XML is not written. Both paths must be assigned before either call.
         Try
-            WriteDoseReponseGraph()
+            WriteTimeResponseGraph()
             WriteXMLDataset()
         Catch ex As Exception
             MsgBox("Unhandled exception! Report files.", MsgBoxStyle.Critical)
