@@ -96,12 +96,12 @@ Public Class frmQCal
         myTimeResExp.dModelSlope = dCoefsarr(1, 0)
 
         'Model Statistics for a Time Response Curve
-        myTimeResExp.dModelInterceptStdError = dCoefsarr(0, 1).ToString
-        myTimeResExp.dModelInterceptZValue = dCoefsarr(0, 2).ToString
+        myTimeResExp.dModelInterceptStdError = dCoefsarr(0, 1)
+        myTimeResExp.dModelInterceptZValue = dCoefsarr(0, 2)
         myTimeResExp.dModelInterceptPval = dCoefsarr(0, 3)
 
-        myTimeResExp.dModelSlopeStdError = dCoefsarr(1, 1).ToString
-        myTimeResExp.dModelSlopeZValue = dCoefsarr(1, 2).ToString
+        myTimeResExp.dModelSlopeStdError = dCoefsarr(1, 1)
+        myTimeResExp.dModelSlopeZValue = dCoefsarr(1, 2)
         myTimeResExp.dModelSlopePval = dCoefsarr(1, 3)
 
         arrFcastCI(0) = myTimeResExp.dEfectiveDose50
@@ -263,12 +263,12 @@ Public Class frmQCal
         myDoseResExp.dModelSlope = dCoefsarr(1, 0)
 
         'Model Statistics for a Dose Response Curve
-        myDoseResExp.dModelInterceptStdError = dCoefsarr(0, 1).ToString
-        myDoseResExp.dModelInterceptZValue = dCoefsarr(0, 2).ToString
+        myDoseResExp.dModelInterceptStdError = dCoefsarr(0, 1)
+        myDoseResExp.dModelInterceptZValue = dCoefsarr(0, 2)
         myDoseResExp.dModelInterceptPval = dCoefsarr(0, 3)
 
-        myDoseResExp.dModelSlopeStdError = dCoefsarr(1, 1).ToString
-        myDoseResExp.dModelSlopeZValue = dCoefsarr(1, 2).ToString
+        myDoseResExp.dModelSlopeStdError = dCoefsarr(1, 1)
+        myDoseResExp.dModelSlopeZValue = dCoefsarr(1, 2)
         myDoseResExp.dModelSlopePval = dCoefsarr(1, 3)
 
         arrFcastCI(0) = myDoseResExp.dEfectiveDose50

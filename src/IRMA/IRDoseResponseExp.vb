@@ -675,12 +675,12 @@ Namespace IRMA
 
             Next
 
-            CurveObj = pane.AddCurve("Actual Response", CType(dataYActual, ZedGraph.IPointList), Color.DarkGreen, ZedGraph.SymbolType.Square)
+            CurveObj = pane.AddCurve("Actual Response", dataYActual, Color.DarkGreen, ZedGraph.SymbolType.Square)
             ' The observed points appear as markers only. The model curve keeps its connecting
             ' line.
             CurveObj.Line.IsVisible = False
 
-            CurveObjModel = pane.AddCurve("Adjusted Model", CType(dataYmodel, ZedGraph.IPointList), Color.Blue, ZedGraph.SymbolType.Circle)
+            CurveObjModel = pane.AddCurve("Adjusted Model", dataYmodel, Color.Blue, ZedGraph.SymbolType.Circle)
 
             zg1.AxisChange()
             zg1.Refresh()

@@ -253,7 +253,7 @@ Public Class IRTimeResponseExp
     Public Function getExpectDependetLogistic(ByVal a As Double, ByVal b As Double, ByVal dTextX As Double)
         Dim p As Double
         Dim u As Double
-        u = CDbl(Exp(a + b * dTextX))
+        u = Exp(a + b * dTextX)
         p = (u / (1 + u)) * 100
         getExpectDependetLogistic = p
     End Function
@@ -265,7 +265,7 @@ Public Class IRTimeResponseExp
     Public Function getPredictedY(ByVal a As Double, ByVal b As Double, ByVal dTesty As Double)
         Dim x As Double
         x = (Math.Log(dTesty / (1 - dTesty)) - a) / b
-        getPredictedY = CDbl(x)
+        getPredictedY = x
     End Function
     ''' <summary>
     ''' Writes one "x,y" line per expanded observation, so MakeDoseSuccesArray must run first.
@@ -488,7 +488,7 @@ Public Class IRTimeResponseExp
             screen.Clear(Color.White)
         End Using
         Me.zg1.GraphPane.CurveList.Clear()
-        CType(Me.zg1.GraphPane.GraphObjList, GraphObjList).Clear()
+        Me.zg1.GraphPane.GraphObjList.Clear()
         Dim rec As RectangleF
         rec.Height = 300
         rec.Width = 400
@@ -549,11 +549,11 @@ Public Class IRTimeResponseExp
             list2.Add(Me.dTime_(i), yadjust1(i))
         Next
         Dim crv As LineItem = pane.AddCurve("Actual Response", _
-            CType(list1, IPointList), Color.DarkGreen, SymbolType.Square)
+            list1, Color.DarkGreen, SymbolType.Square)
         ' Observed percentages show as markers only; the fitted curve keeps its connecting line.
         crv.Line.IsVisible = False
         crvLine = pane.AddCurve("Adjusted Model", _
-             CType(list2, IPointList), Color.Blue, SymbolType.Circle)
+             list2, Color.Blue, SymbolType.Circle)
 
         ' AxisChange recomputes the scale layout and must run before pane.Draw.
         Me.zg1.AxisChange()
