@@ -532,7 +532,7 @@ Namespace IRMA
             xmlw.WriteStartElement("Image")
             ' This must match pngGraphPath_ in WriteReportFiles so the report finds the saved
             ' image.
-            xmlw.WriteString(sReportRoute + "report_resources\" + pngGraphFileName_)
+            xmlw.WriteString(sReportRoute + picturefilepath + pngGraphFileName_)
             xmlw.WriteEndElement()
 
             '' Datos de concnetracion normal, vs, porcentaje
@@ -706,8 +706,8 @@ Namespace IRMA
 
             ' These paths must be set before the private writers run, because both writers read
             ' them rather than taking parameters.
-            xmlDatasetPath_ = sReportRoute + "xml_datasources\" + xmlDatasetFileName_
-            pngGraphPath_ = sReportRoute + "report_resources\" + pngGraphFileName_
+            xmlDatasetPath_ = sReportRoute + xmldatasetfilepath + xmlDatasetFileName_
+            pngGraphPath_ = sReportRoute + picturefilepath + pngGraphFileName_
 
             Try
                 ' The graph is written first. If it throws, the XML is not written, and the catch

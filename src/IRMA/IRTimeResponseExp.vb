@@ -437,7 +437,7 @@ Public Class IRTimeResponseExp
 
         element = CInt(dDose_)
         myXmlWriter.WriteStartElement("Image")
-        myXmlWriter.WriteString(sReportRoute & "report_resources\" & _
+        myXmlWriter.WriteString(sReportRoute & picturefilepath & _
             pngGraphFileName_)
         myXmlWriter.WriteEndElement()
 
@@ -574,9 +574,9 @@ Public Class IRTimeResponseExp
         pngGraphFileName_ = expid.ToString & dDose_ & _
             Format(Now, "yyyy-MM-dd") & ".png"
         xmlDatasetPath_ = sReportRoute & _
-            "xml_datasources\" & xmlDatasetFileName_
+            xmldatasetfilepath & xmlDatasetFileName_
         pngGraphPath_ = sReportRoute & _
-            "report_resources\" & pngGraphFileName_
+            picturefilepath & pngGraphFileName_
         ' The graph is written before the XML, whose Image element names the PNG. If the graph
         ' fails, the XML is not written. Both paths must be assigned before either call.
         Try
