@@ -736,7 +736,7 @@ Public Class frmQCal
 
         For Each astr In rowVal
             ' The piece after the last line end holds nothing but line-end characters.
-            If astr.Trim(Chr(13), Chr(10)) = "" Then Exit Sub
+            If astr.Trim(ControlChars.Cr, ControlChars.Lf) = "" Then Exit Sub
 
             ' Keeps one row beyond the row being written, so the next pasted line always has a
             ' target row.
@@ -747,15 +747,15 @@ Public Class frmQCal
             '------------------------------------------------------------------------------ 
             ' Split the row into an array of cells.  Cells are divided by chr9 (tab)
             '------------------------------------------------------------------------------
-            cellVal = astr.Split(Chr(9))
+            cellVal = astr.Split(ControlChars.Tab)
 
             '-------------------------------------------------------------------------
             ' For all cells in a row, place each cell's value in dgv
             '-------------------------------------------------------------------------
 
             For Each cellStr In cellVal
-                If cellStr.Contains(Chr(9)) Then
-                    cellStr = cellStr.Replace(Chr(9), "")
+                If cellStr.Contains(ControlChars.Tab) Then
+                    cellStr = cellStr.Replace(ControlChars.Tab, "")
                 End If
                 ' Cells to the right of the last grid column are dropped without a message.
                 If iColIndex < dgDosis.ColumnCount Then
@@ -797,7 +797,7 @@ Public Class frmQCal
         str = Clipboard.GetText
         ' Rows end with CR LF, LF or CR. The empty pieces between them, and after the line end that
         ' ends a spreadsheet copy, add no row.
-        arrstr = str.Split(New Char() {Chr(13), Chr(10)}, StringSplitOptions.RemoveEmptyEntries)  'split the string into rows
+        arrstr = str.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)  'split the string into rows
 
         'This code fixed a defect in .4: Re did the way the code reads in xls data
         'if a cell is blanl from the xls snip. Bug Track 103
@@ -811,7 +811,7 @@ Public Class frmQCal
                     objDataGridView.Rows.Add()
                 End If
 
-                strarr = arrstr(y).Split(Chr(9))  ' Splits the row into an array of cells (Chr(9) = vbTab)
+                strarr = arrstr(y).Split(ControlChars.Tab)  ' Splits the row into an array of cells
 
 
                 For x = 0 To strarr.Length - 1
@@ -825,7 +825,7 @@ Public Class frmQCal
 
             ' Any failure in the loop ends here, typically a row with more cells than the grid has
             ' columns. Rows filled before the failure stay in the grid.
-            MessageBox.Show("INPUT ERROR" & Chr(13) & Chr(10) & _
+            MessageBox.Show("INPUT ERROR" & vbCrLf & _
                             "More Columns in the source that in the destination!" & objDataGridView.ColumnCount)
 
         End Try

@@ -683,7 +683,7 @@ Module mdlFunctions
         Dim lRet As Integer
 
         'Allocate some space
-        sRet = New String(Chr(0), 500)
+        sRet = New String(ControlChars.NullChar, 500)
 
         'Get the ini value
         lRet = GetPrivateProfileString(sSection, sKeyName, sDefault, sRet, Len(sRet), sFileName)

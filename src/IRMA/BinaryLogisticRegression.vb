@@ -599,7 +599,7 @@ Public Class BinaryLogisticRegression
                 Error_ = "Insufficient observations to complete analysis."
                 Exit Sub
             Else
-                MsgBox("The analysis may have too few" & Chr(13) & "observations.  It is recommended" & Chr(13) & "to have 2 observations for each" & Chr(13) & "variable in the model.", MsgBoxStyle.Exclamation, "Warning!")
+                MsgBox("The analysis may have too few" & vbCr & "observations.  It is recommended" & vbCr & "to have 2 observations for each" & vbCr & "variable in the model.", MsgBoxStyle.Exclamation, "Warning!")
             End If
         End If
         ' Check for weights
@@ -1396,8 +1396,8 @@ Public Class BinaryLogisticRegression
             Else
                 Deviance_ = 0
                 Pstat_ = 0
-                MsgBox("Model uses all degrees of freedom" & Chr(13) & _
-                       "or leverage is equal to 1. Goodness" & Chr(13) & _
+                MsgBox("Model uses all degrees of freedom" & vbCr & _
+                       "or leverage is equal to 1. Goodness" & vbCr & _
                        " of fit tests cannot be computed.", MsgBoxStyle.Exclamation, "Error!")
             End If
         End If
@@ -1625,11 +1625,11 @@ Err_Trap:
         ' or more asks whether to go on. For example, a single clamped case among 500 gives 0.002.
         crit = Sep / n
         If crit >= 0.05 Then
-            MsgBox("Complete separation of data points.  Maximum " & Chr(13) & "likelihood estimates may not exist." & Chr(13) & Chr(13) & "Procedure aborting.", MsgBoxStyle.Exclamation, "ERROR!")
+            MsgBox("Complete separation of data points.  Maximum " & vbCr & "likelihood estimates may not exist." & vbCr & vbCr & "Procedure aborting.", MsgBoxStyle.Exclamation, "ERROR!")
             QSEP = True
             Exit Function
         ElseIf crit >= 0.0001 Then
-            If MsgBox("Quasi-separation of the iterative algorithm." & Chr(13) & Chr(13) & "Results may be misleading.", MsgBoxStyle.YesNo, "Continue?") = MsgBoxResult.No Then
+            If MsgBox("Quasi-separation of the iterative algorithm." & vbCr & vbCr & "Results may be misleading.", MsgBoxStyle.YesNo, "Continue?") = MsgBoxResult.No Then
                 QSEP = True
                 Exit Function
             End If
