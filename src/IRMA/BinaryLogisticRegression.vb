@@ -908,11 +908,8 @@ Public Class BinaryLogisticRegression
             'Step 4
             ' A full step that changes -2LogL by less than the criterion has converged, even when
             ' rounding leaves the value a little above H2.
-            If Iter = 1 Or Log2LH2_ < H2 Or _
-                (lambda = 1 And Abs(Log2LH2_ - H2) < Convg_ * Abs(H2)) Then
-                If lambda = 1 And H2 > 0 Then
-                    If Abs(Log2LH2_ - H2) / Abs(H2) < Convg_ Then Converged = True
-                End If
+            Converged = lambda = 1 And H2 > 0 And Abs(Log2LH2_ - H2) / Abs(H2) < Convg_
+            If Iter = 1 Or Log2LH2_ < H2 Or Converged Then
                 'Step 5
                 lambda = 1.0#
                 Adjust = b_
