@@ -775,9 +775,10 @@ Public Class frmQCal
     Private Sub tsbCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles tsbGridCopy.Click
 
+        Dim content As DataObject = dgDosis.GetClipboardContent
         ' With no cell selected, as in an erased grid, there is nothing to copy.
-        If dgDosis.GetClipboardContent Is Nothing Then Exit Sub
-        Clipboard.SetDataObject(dgDosis.GetClipboardContent)
+        If content Is Nothing Then Exit Sub
+        Clipboard.SetDataObject(content)
     End Sub
 
 
